@@ -164,7 +164,7 @@ Class MainWindow
             End If
             'Set the lblVMName1 content to the VM name without its extension
             'and add tooltips
-            lblVMName1.Content = currentName.TrimEnd(".", "v", "m", "c")
+            lblVMName1.Content = IO.Path.GetFileNameWithoutExtension(currentName)
             lblVMName1.ToolTip = lblVMName1.Content
             lblOS1.ToolTip = lblOS1.Content
             ' The Boolean shows as "True" or "False".
