@@ -337,12 +337,13 @@ Class MainWindow
 
     ''' <summary>
     ''' Enter re-reads the first file of the last Browse selection; the typed text itself is not
-    ''' parsed into paths.
+    ''' parsed into paths, so before any Browse selection Enter does nothing.
     ''' </summary>
     Private Sub txtVirtualMachine_KeyDown(sender As Object, e As Input.KeyEventArgs) Handles txtVirtualMachine.KeyDown
-        'If user hits Enter on the txtVirtualMachine and the textbox is not empty
+        'If user hits Enter on the txtVirtualMachine, the textbox is not empty
+        'and files have been selected
         If e.Key = Input.Key.Enter And Not String.IsNullOrEmpty(txtVirtualMachine.Text) And
-                Not String.IsNullOrWhiteSpace(txtVirtualMachine.Text) Then
+                Not String.IsNullOrWhiteSpace(txtVirtualMachine.Text) And Not IsNothing(filenames) Then
             VMIndex = 0
             'Begin to read the VMC file
             currentName = filenames.GetValue(VMIndex)
@@ -476,8 +477,10 @@ Class MainWindow
 
     ''' <summary>
     ''' Always returns to the first selected file, which also resets the multi-file position.
+    ''' Before any Browse selection there is nothing to reload.
     ''' </summary>
     Private Sub btnReload_Click(sender As Object, e As RoutedEventArgs) Handles btnReload.Click
+        If IsNothing(filenames) Then Exit Sub
         'Reload data of the VMC
         VMIndex = 0
         currentName = filenames.GetValue(VMIndex)
