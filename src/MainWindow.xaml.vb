@@ -108,15 +108,15 @@ Class MainWindow
                 'Load the "time_bytes" node
                 xmlnode = xmldoc.SelectSingleNode("/preferences/hardware/bios/time_bytes")
                 'Format the value retrieved from "time_bytes" node to our understanding
-                Dim temp1 As String = xmlnode.InnerText
+                Dim timeBytes As String = xmlnode.InnerText
                 ' Builds ddMMyyyy from day and month at time_bytes chars 14-17, the century at
                 ' cmos chars 72-73, and the two-digit year at time_bytes chars 18-19. For
                 ' example, time_bytes "00000000000000251208" with "20" in cmos gives
                 ' "25122008", which is 25 Dec 2008.
-                Dim temp2 As String = temp1.Substring(14, 4) & cmos.Substring(72, 2) & temp1.Substring(18, 2)
+                Dim dateText As String = timeBytes.Substring(14, 4) & cmos.Substring(72, 2) & timeBytes.Substring(18, 2)
                 ' Text that is not a valid date throws FormatException, which is reported as
                 ' ERR002.
-                time = DateTime.ParseExact(temp2, "ddMMyyyy", Nothing)
+                time = DateTime.ParseExact(dateText, "ddMMyyyy", Nothing)
                 'Load the date to our DatePicker
                 datePicker.SelectedDate = time
                 'Set our date variable, used later by the confirmation message
