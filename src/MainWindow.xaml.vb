@@ -242,7 +242,7 @@ Class MainWindow
                 'Create new element called "components"
                 Dim addelement = xmldoc.CreateElement("components")
                 'Put elements inside
-                addelement.InnerXml = "<host_time_sync><enabled type=" & Chr(&H22) & "boolean" & Chr(&H22) & ">false</enabled></host_time_sync>"
+                addelement.InnerXml = "<host_time_sync><enabled type=""boolean"">false</enabled></host_time_sync>"
                 'Load the parent node
                 xmlnode = xmldoc.SelectSingleNode("/preferences/integration/microsoft")
                 'Append the new "components" element
